@@ -46,7 +46,8 @@ Public Class frmMain
         mvc.Model.Tooltip = theTooltip
         mvc.Model.ChipType = CType(My.Settings.Model, mvc.nbm_types.cm_chipType)
 
-        If mvc.Model.ChipType = mvc.nbm_types.cm_chipType.no_chip Then
+        ' A 5100 family type has built its views already, through ChipTypeChanged.
+        If Not ModelIs5100 Then
             BuildModelViews()
             lblTitle.Left = (pnl.Width - 6) - lblTitle.Width
 
@@ -88,6 +89,8 @@ Public Class frmMain
         m_tmr = New Timer
         m_tmr.Interval = cSlow
         m_tmr.Enabled = True
+        ' Shows the mode that was kept, and enables Read, Write and Demo as it and the interface ask.
+        tsbAuto_Click(tsbAuto, EventArgs.Empty)
         Return
     End Sub
 
@@ -173,6 +176,7 @@ Public Class frmMain
                     tsbWrite.Enabled = True
                     tsbRead.Enabled = True
                     tsbDemo.Enabled = True
+                    AdjustIOBtnState()
                 End If
             End If
         End Set
@@ -482,8 +486,12 @@ Public Class frmMain
         If Not (GuiShows7100 Xor ModelIs5100) Then
             Dim pl As PictureBox = pcbLogo
             Dim lb As Label = lblTitle
-            ' Clear also removes the logo and the title, which BuildModelViews relies on, so they
-            ' are added back first.
+            ' The old panels are disposed, which removes their views from the model. Clear also
+            ' removes the logo and the title, which BuildModelViews relies on, so they are added
+            ' back first.
+            For Each old As GroupPanel In pnl.Controls.OfType(Of GroupPanel)().ToList()
+                old.Dispose()
+            Next
             pnl.Controls.Clear()
             pnl.Controls.Add(pl)
             pnl.Controls.Add(lb)

@@ -275,6 +275,8 @@ Public Class Model
 	Friend Shared Sub Register(ByVal v As View)
 		m_views.Add(v)
 		If v.HasControl Then
+			' A view goes when its control is disposed, such as with the window that holds it.
+			AddHandler v.Ctrl.Disposed, Sub(sender As Object, e As EventArgs) RemoveView(v)
 			CreatInfoHotspot(v)
 			AddHandler v.Ctrl.MouseUp, AddressOf PopupName
 			' Sets the control's initial access state from the model before the user can touch it.

@@ -370,6 +370,14 @@ Public Module nbm_types
         dh_buttonNC
         dh_label
         dh_trackbar
+        ' The names the program's builder uses for the same hints.
+        cdh_text = dh_label
+        cdh_hexValue = dh_number
+        cdh_led = LedOrangeGreen
+        cdh_CGVLG = LedRedYellow
+        cdh_Checkbox = dh_checkbox
+        cdh_ClickButton = dh_buttonNO
+        cdh_BiState = dh_buttonNC
     End Enum
 
     Public Enum cm_modifier As Int32
@@ -407,8 +415,8 @@ Public Module nbm_types
     '< error codes
     Public Enum cm_result As Int32
         ''' <summary>
-        ''' Ok is the only success code. The others follow at 1 to 10, and cm_count (11) marks the
-        ''' end of the list.
+        ''' Ok is the only success code. The others follow at 1 to 10, cm_count (11) marks the end
+        ''' of that list, and the MIF results follow at 12 to 16.
         ''' </summary>
         Ok = 0
         cm_badParam     'e.g. paramNo
@@ -422,10 +430,20 @@ Public Module nbm_types
         Io           'reading File failed
         cm_unknown      'unknown result received cause an exception
         cm_count
+        ' The results of reading and writing a MIF, after the end of the list above.
+        cmIllegalName   'file name empty or malformed
+        cmFailed        'malformed line (errRef = line number)
+        cmBadHeader     'wrong header line
+        cmBadDimension  'WIDTH or DEPTH other than 8 and 64
+        cmOpenError     'file could not be opened or created (errRef = error number)
+        cmOK = Ok
+        cmBadAddress = cm_badAddress 'errRef = the address
+        cmReadError = Io 'errRef = error number
+        cmOutOfMemory = Mem
     End Enum
 
     ''' <summary>
-    ''' Values 0 to 3 must match the native chip type enum, and ct_count (4) is a loop bound.
+    ''' Values -1 to 3 must match the native chip type enum, and ct_count (4) is a loop bound.
     ''' ev_chipTypeChanged delivers one of these as a UInteger, so convert it with CType(param,
     ''' cm_chipType).
     ''' </summary>
@@ -435,6 +453,9 @@ Public Module nbm_types
         Nbm5100A
         Nbm5100B
         ct_count
+        no_chip = -1
+        open5100 = Nbm5100A
+        closed5100 = Nbm5100B
     End Enum
 
 #End Region

@@ -36,6 +36,7 @@ Public Class View
         ttValueText
         ttDecimal
         ttHexadecimal
+        Hex = ttHexadecimal
     End Enum
 
     ''' <summary>
@@ -813,7 +814,6 @@ Public Class View
             AddHandler Me.Ctrl.MouseEnter, New EventHandler(AddressOf Me.MouseEnter)
             AddHandler Me.Ctrl.MouseLeave, New EventHandler(AddressOf Me.MouseLeave)
             AddHandler Me.Ctrl.VisibleChanged, New System.EventHandler(AddressOf Ctrl_VisibleChanged)
-            Me.Ctrl.Text = Me.m_data.Caption
             btn.FlatStyle = FlatStyle.Flat
             btn.FlatAppearance.BorderSize = 1
             Me.UpdateControl()
