@@ -130,6 +130,29 @@ Public Module Ui
         Environment.SetEnvironmentVariable("CM_NBMX100_CHIP", Nothing)
     End Sub
 
+    ''' <summary>
+    ''' Types keys (xdotool's names, such as "ctrl+F3") on the X display with the pointer over the
+    ''' window, or holds them down while act runs, as the user's keyboard does.
+    ''' </summary>
+    Public Sub Keys(form As Form, names As String, Optional act As Action = Nothing)
+        Dim centre As Point = form.PointToScreen(New Point(form.ClientSize.Width \ 2, form.ClientSize.Height \ 2))
+        Xdotool("mousemove " & centre.X & " " & centre.Y)
+        If act Is Nothing Then
+            Xdotool("key " & names)
+            Pump(200)
+        Else
+            Xdotool("keydown " & names)
+            Pump(200)
+            act()
+            Xdotool("keyup " & names)
+            Pump(200)
+        End If
+    End Sub
+
+    Private Sub Xdotool(args As String)
+        Process.Start("xdotool", args).WaitForExit()
+    End Sub
+
     <DllImport("libc", SetLastError:=True)>
     Private Function dup(fd As Integer) As Integer
     End Function

@@ -466,6 +466,8 @@ Public Class frmMain
         m_settingup = True
         pnl.ClientSize = minSize
         ClientSize = New Size(pnl.ClientSize.Width, pnl.ClientSize.Height + pnl.Top + 10)
+        ' A layout of the same size as before raises no SizeChanged, so the limits are set here.
+        If m_settingup Then frmMain_SizeChanged(Me, EventArgs.Empty)
         pnl.Visible = True
         m_GuiShows7100 = Not ModelIs5100
         My.Settings.Model = mvc.Model.ChipType
