@@ -11,12 +11,15 @@ for proj in 001_Midevik/src/Midevik.vbproj tests/Midevik.Tests.vbproj; do
 done
 [ "${1:-}" = test ] || exit 0
 
+# The runner goes beside the tests, so that the program's info folder stands beside the running
+# program, as it does beside Midevik.exe.
 console=$(find "${NUGET_PACKAGES:-$HOME/.nuget/packages}/nunit.consolerunner" -name nunit3-console.exe | head -n 1)
+cp -r "$(dirname "$console")"/. tests/bin/Debug/net48/
 # The tests keep their settings in a home of their own, and the chip is the stand-in's default.
 export HOME="$PWD/tests/bin/home" MONO_IOMAP=all BROWSER="$PWD/tests/browser.sh"
 unset CM_NBMX100_CHIP
 rm -rf "$HOME" && mkdir -p "$HOME"
-runner=(mono "$console" tests/bin/Debug/net48/Midevik.Tests.dll --inprocess --noresult)
+runner=(mono tests/bin/Debug/net48/nunit3-console.exe tests/bin/Debug/net48/Midevik.Tests.dll --inprocess --noresult)
 [ -n "${DISPLAY:-}" ] || runner=(xvfb-run -a -s "-screen 0 1280x1024x24" "${runner[@]}")
 status=0
 "${runner[@]}" | tee tests/bin/test.log || status=$?

@@ -25,8 +25,19 @@ Public NotInheritable Class frmAbout
     Private Sub lllIcons_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lllUsbIcons.LinkClicked
         ' Shows the link in the visited color before the browser is launched.
         lllUsbIcons.LinkVisited = True
-        ' On .NET Framework this opens the link in the default browser through the shell.
-        System.Diagnostics.Process.Start("https://www.flaticon.com/free-icons/usb")
+        OpenLink("https://www.flaticon.com/free-icons/usb")
+    End Sub
+
+    ''' <summary>
+    ''' Hands the address to the system's browser: on Windows through the shell, elsewhere through
+    ''' xdg-open, since Mono's shell execute there does not open addresses.
+    ''' </summary>
+    Private Sub OpenLink(address As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            System.Diagnostics.Process.Start("xdg-open", address)
+        Else
+            System.Diagnostics.Process.Start(address)
+        End If
     End Sub
 
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
@@ -35,7 +46,7 @@ Public NotInheritable Class frmAbout
 
     Private Sub lllOtherIcons_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lllOtherIcons.LinkClicked
         lllOtherIcons.LinkVisited = True
-        System.Diagnostics.Process.Start("https://icons8.com")
+        OpenLink("https://icons8.com")
     End Sub
 
     Private Sub btnUELA_Click(sender As Object, e As EventArgs) Handles btnUELA.Click

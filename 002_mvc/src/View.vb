@@ -372,8 +372,9 @@ Public Class View
 
                 Case ViewType.slider
                     Dim slider As TrackBar = TryCast(Me.m_ctrl, TrackBar)
-                    ' The slider is only touched when its position differs from the value.
-                    If Not slider Is Nothing AndAlso slider.Value <> v Then Me.SetTrackbarValue(slider)
+                    ' SetTrackbarValue moves the slider only when its position differs from the
+                    ' value.
+                    If Not slider Is Nothing Then Me.SetTrackbarValue(slider)
 
                 Case ViewType.radio
                     Dim rbt As RadioButton = TryCast(Me.m_ctrl, RadioButton)
@@ -381,6 +382,8 @@ Public Class View
 
                 Case ViewType.button
                     Dim btn As Button = TryCast(Me.m_ctrl, Button)
+                    ' A button shows no value, so it is ready for the next click at once.
+                    Me.m_updating = False
             End Select
         End If
     End Sub
