@@ -107,6 +107,7 @@ Public Class ProgramTests
         Assert.That(Connection.DeviceConnected, Iz.False)
         Assert.That(main.tslChipInfo.Text, Iz.EqualTo("No device connected"))
         Assert.That(main.lblTitle.Text, Iz.EqualTo("Battery Manager"))
+        Assert.That(Interval, Iz.EqualTo(500))
     End Sub
 
     <Test>

@@ -87,10 +87,10 @@ Public Class frmMain
         End If
 
         m_tmr = New Timer
-        m_tmr.Interval = cSlow
-        m_tmr.Enabled = True
         ' Shows the mode that was kept, and enables Read, Write and Demo as it and the interface ask.
         tsbAuto_Click(tsbAuto, EventArgs.Empty)
+        m_tmr.Interval = cSlow
+        m_tmr.Enabled = True
         Return
     End Sub
 
