@@ -207,6 +207,14 @@ static int reg_flag(int addr, int which) /* which: 0 readable, 1 writable, 2 rea
     return any ? flag : which != 2;
 }
 
+/* Reports that the pending flag of a register's parameters flipped. */
+static void flag_changed(int addr)
+{
+    for (unsigned i = 1; i < NPARAMS; i++)
+        if (params[i].reg == addr)
+            notify(i, ev_updateFlagChanged);
+}
+
 /* Puts a new value into a model register and reports what that changed. */
 static void model_store(int addr, uint8_t value, int mark_pending)
 {
@@ -223,18 +231,14 @@ static void model_store(int addr, uint8_t value, int mark_pending)
         }
     }
     if (pending[addr] != was)
-        for (unsigned i = 1; i < NPARAMS; i++)
-            if (params[i].reg == addr)
-                notify(i, ev_updateFlagChanged);
+        flag_changed(addr);
 }
 
 static void clear_pending(int addr)
 {
     if (pending[addr]) {
         pending[addr] = 0;
-        for (unsigned i = 1; i < NPARAMS; i++)
-            if (params[i].reg == addr)
-                notify(i, ev_updateFlagChanged);
+        flag_changed(addr);
     }
 }
 
