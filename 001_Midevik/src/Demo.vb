@@ -431,7 +431,7 @@ Public Class Demo
     ''' </summary>
     Public Sub Abort()
         m_state = states.stopped
-        If m_tt IsNot Nothing Then m_tt.Dispose() : m_tt = Nothing
+        If m_tt IsNot Nothing Then m_tt.Close() : m_tt.Dispose() : m_tt = Nothing
     End Sub
 #End Region
 

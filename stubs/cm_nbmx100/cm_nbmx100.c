@@ -71,7 +71,7 @@ static const param_t params[] = {
     {"Vfix", "Fixed voltage", "The voltage the capacitor is charged to with a fixed profile.",
      g_charge, 1, dh_list, 0x11, 0, 4,
      "2.0 V|2.2 V|2.4 V|2.6 V|2.8 V|3.0 V|3.2 V|3.4 V|3.6 V|3.8 V|4.0 V|4.2 V|4.4 V|4.6 V|4.8 V|5.0 V",
-     "3.0 V|3.3 V|3.6 V|4.0 V", NULL, 5, 1, 1, 0, "", 0},
+     "3.0 V|3.3 V|3.6 V|4.0 V", NULL, 3, 1, 1, 0, "", 0},
     {"cghCur", "Charge current", "The current the capacitor is charged with.", g_charge, 2, dh_list,
      0x10, 4, 2, "2 mA|4 mA|8 mA|16 mA", "1 mA|2 mA|4 mA|8 mA", NULL, 2, 1, 1, 0, "", 0},
     {"onDemand", "On demand", "Charges the capacitor and switches the output on when it is full.",
