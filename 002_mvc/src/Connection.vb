@@ -31,22 +31,12 @@ Public Class Connection
         RaiseEvent InterfaceStateChanged(connected)
     End Sub
 
-    Private Delegate Function InfoGetter(ByVal text As System.Text.StringBuilder, ByVal size As UInteger) As cm_result
-
-    Private Shared Function Info(ByVal getter As InfoGetter) As String
-        Dim str As New System.Text.StringBuilder(256)
-        If getter(str, 256) = cm_result.Ok Then
-            Return str.ToString
-        End If
-        Return ""
-    End Function
-
     ''' <summary>
     ''' The chip's name, protocol and address, as the native library describes them.
     ''' </summary>
     Public Shared ReadOnly Property DeviceInfo() As String
         Get
-            Return Info(AddressOf cm_getDeviceInfo_hidden)
+            Return Parameter.ReadText(Function(str) cm_getDeviceInfo_hidden(str, 256))
         End Get
     End Property
 
@@ -55,7 +45,7 @@ Public Class Connection
     ''' </summary>
     Public Shared ReadOnly Property ConnectionInfo() As String
         Get
-            Return Info(AddressOf cm_getInterfaceInfo_hidden)
+            Return Parameter.ReadText(Function(str) cm_getInterfaceInfo_hidden(str, 256))
         End Get
     End Property
 

@@ -16,14 +16,12 @@ Public Class Parameter
     End Property
 
     ''' <summary>
-    ''' Reads one text of the model through a call that fills a StringBuilder; a failed call gives
-    ''' an empty text.
+    ''' Reads one text of the model through a call that fills a 256-character StringBuilder; a failed
+    ''' call gives an empty text.
     ''' </summary>
-    Private Delegate Function TextGetter(ByVal param As UInteger, ByVal str As System.Text.StringBuilder, ByVal size As Integer) As cm_result
-
-    Private Function GetText(ByVal getter As TextGetter) As String
+    Friend Shared Function ReadText(ByVal getter As Func(Of System.Text.StringBuilder, cm_result)) As String
         Dim str As New System.Text.StringBuilder(256)
-        If getter(m_index, str, 256) = cm_result.Ok Then
+        If getter(str) = cm_result.Ok Then
             Return str.ToString
         End If
         Return ""
@@ -31,25 +29,25 @@ Public Class Parameter
 
     Public ReadOnly Property Name() As String
         Get
-            Return GetText(AddressOf cm_getParameter_hidden)
+            Return ReadText(Function(str) cm_getParameter_hidden(m_index, str, 256))
         End Get
     End Property
 
     Public ReadOnly Property Caption() As String
         Get
-            Return GetText(AddressOf cm_getCaption_hidden)
+            Return ReadText(Function(str) cm_getCaption_hidden(m_index, str, 256))
         End Get
     End Property
 
     Public ReadOnly Property Description() As String
         Get
-            Return GetText(AddressOf cm_getDescription_hidden)
+            Return ReadText(Function(str) cm_getDescription_hidden(m_index, str, 256))
         End Get
     End Property
 
     Public ReadOnly Property Details() As String
         Get
-            Return GetText(AddressOf cm_getParamDetails_hidden)
+            Return ReadText(Function(str) cm_getParamDetails_hidden(m_index, str, 256))
         End Get
     End Property
 
@@ -103,11 +101,7 @@ Public Class Parameter
     ''' </summary>
     Default Public ReadOnly Property Item(ByVal i As UInteger) As String
         Get
-            Dim str As New System.Text.StringBuilder(256)
-            If cm_getParamValueText_hidden(m_index, i, str, 256) = cm_result.Ok Then
-                Return str.ToString
-            End If
-            Return ""
+            Return ReadText(Function(str) cm_getParamValueText_hidden(m_index, i, str, 256))
         End Get
     End Property
 
@@ -124,7 +118,7 @@ Public Class Parameter
 
     Public Property Text() As String
         Get
-            Return GetText(AddressOf cm_getParamCurValueAsText_hidden)
+            Return ReadText(Function(str) cm_getParamCurValueAsText_hidden(m_index, str, 256))
         End Get
         Set(ByVal value As String)
             cm_setParamCurValueAsText_hidden(m_index, value)
