@@ -60,6 +60,27 @@ Public Class WindowTests
     End Sub
 
     <Test>
+    Public Sub J12_TheBalloonKeepsItsButtonsUnderTheMessage()
+        Using tt As New frmTooltip
+            tt.Show()
+            ' Each button ends where the countdown puts Skip: 9 pixels past the message's width.
+            tt.AllowSkip = True
+            tt.Message = "Restart charging the capacitor in 5 seconds."
+            Assert.That(tt.lblSkip.Right, Iz.EqualTo(tt.lblMsg.Width + 9))
+            tt.AllowSkip = False
+            tt.ExtraButton = "Skip intro"
+            Assert.That(tt.lblExtra.Right, Iz.EqualTo(tt.lblMsg.Width + 9))
+            tt.Message = "Early warning of storage capacitor depletion."
+            Assert.That(tt.lblExtra.Right, Iz.EqualTo(tt.lblMsg.Width + 9))
+            ' Below the message, however often the arrow moves.
+            For Each dir As frmTooltip.ArrowDirection In {frmTooltip.ArrowDirection.TopLeft, frmTooltip.ArrowDirection.TopRight, frmTooltip.ArrowDirection.BottomLeft}
+                tt.Direction = dir
+                Assert.That({tt.lblSkip.Top, tt.lblExtra.Top}, Iz.EqualTo({tt.lblMsg.Bottom, tt.lblMsg.Bottom}), dir.ToString())
+            Next
+        End Using
+    End Sub
+
+    <Test>
     Public Sub J12_WithoutAChipTheDemoDoesNotStart()
         Environment.SetEnvironmentVariable("CM_NBMX100_CHIP", "none")
         main = Connected(Start())

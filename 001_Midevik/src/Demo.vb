@@ -101,6 +101,8 @@ Public Class Demo
             m_ena = Value
             If m_ena Then
                 m_state = states.init
+                ' A wait left pending from before is armed afresh.
+                m_nextState = states.stopped
             Else
                 ' Tick has no case for stopped, so the machine idles but keeps reading the board.
                 ' The tooltip is not closed here.
@@ -197,7 +199,7 @@ Public Class Demo
     ''' </summary>
     Private Sub Wait(seconds As Integer, nextState As states)
         If m_nextState <> nextState Then
-            m_timerEnds = DateAdd(DateInterval.Second, seconds, TimeOfDay)
+            m_timerEnds = DateAdd(DateInterval.Second, seconds, Now)
             m_nextState = nextState
         Else
             m_state = WaitExpired
@@ -207,7 +209,7 @@ Public Class Demo
         Get
             ' TotalSeconds is a Double and is rounded when stored as Integer, so 4.6 seconds left
             ' shows as 5.
-            WaitLeft = (m_timerEnds - TimeOfDay).TotalSeconds
+            WaitLeft = (m_timerEnds - Now).TotalSeconds
         End Get
     End Property
 
@@ -217,7 +219,7 @@ Public Class Demo
     ''' </summary>
     Private ReadOnly Property WaitExpired() As states
         Get
-            If m_timerEnds > TimeOfDay Then
+            If m_timerEnds > Now Then
                 If m_tt IsNot Nothing Then m_tt.WaitLeft = WaitLeft
                 WaitExpired = m_state
             Else
@@ -471,7 +473,7 @@ Public Class Demo
     Private Sub m_tt_Skipped() Handles m_tt.Skipped
         ' Puts the deadline one second in the past so the next Wait call passes to its pending
         ' state. States that never call Wait are unaffected.
-        m_timerEnds = DateAdd(DateInterval.Second, -1, TimeOfDay)
+        m_timerEnds = DateAdd(DateInterval.Second, -1, Now)
     End Sub
 
     Private Sub m_tt_ExtraClicked() Handles m_tt.Extra_Clicked

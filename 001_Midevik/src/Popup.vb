@@ -35,7 +35,7 @@ Public Class Popup
     For Each param In m_params
       For Each v In mvc.Model.Find(param.Name)
         If v.HasControl Then
-          ypts.Add(m_parent.PointToClient(v.Ctrl.PointToScreen(v.Ctrl.Location)).Y)
+          ypts.Add(m_parent.PointToClient(v.Ctrl.Parent.PointToScreen(v.Ctrl.Location)).Y)
         End If
       Next
     Next
@@ -43,17 +43,18 @@ Public Class Popup
     Dim h As Integer = 0
     Dim dividers As New List(Of divider)
     For Each altitude In ypts
-      Dim d As New divider(h, 0, w, altitude)
+      Dim d As New divider(0, h, w, altitude - h)
       dividers.Add(d)
-      d = New divider(h, w, w, altitude)
+      d = New divider(w, h, w, altitude - h)
       dividers.Add(d)
-      h += altitude
+      h = altitude
     Next
 
   End Sub
   Public Sub Hide()
     ' The tooltip is hidden on the same window it was shown on.
     m_tt.Hide(m_parent)
+    m_tt.Dispose()
   End Sub
   Public Sub New(parent As Form, txt As String, params() As mvc.Parameter)
     m_parent = parent

@@ -140,7 +140,7 @@ Partial Class frmAbout
         'btnUELA
         '
         Me.btnUELA.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.btnUELA.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnUELA.DialogResult = System.Windows.Forms.DialogResult.None
         Me.btnUELA.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnUELA.Location = New System.Drawing.Point(328, 293)
         Me.btnUELA.Name = "btnUELA"

@@ -55,5 +55,6 @@ Public NotInheritable Class frmAbout
         ' Passing Me makes this form the owner, and the call blocks until the license dialog
         ' closes.
         myLicense.ShowDialog(Me)
+        myLicense.Dispose()
     End Sub
 End Class

@@ -177,6 +177,8 @@ Public Class frmMain
                     tsbRead.Enabled = True
                     tsbDemo.Enabled = True
                     AdjustIOBtnState()
+                    ' The Demo's fast ticks stop; manual mode goes back to the slow interval.
+                    If Not tsbAuto.Checked Then m_tmr.Interval = cSlow
                 End If
             End If
         End Set

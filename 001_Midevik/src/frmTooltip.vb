@@ -103,7 +103,7 @@ Public Class frmTooltip
         If lblSkip.Visible Then
           Me.lblExtra.Location = New Point(lblSkip.Left - lblExtra.Width - 20, lblMsg.Top + lblMsg.Height)
         Else
-          Me.lblExtra.Location = New Point(lblMsg.Left + 9 - Me.lblSkip.Width, lblMsg.Top + lblMsg.Height)
+          Me.lblExtra.Location = New Point(lblMsg.Width + 9 - Me.lblExtra.Width, lblMsg.Top + lblMsg.Height)
         End If
       End If
     End Set
@@ -144,8 +144,9 @@ Public Class frmTooltip
       If m_dir = ArrowDirection.TopLeft Or m_dir = ArrowDirection.TopRight Then
         lblMsg.Top += cArrowSz
         lblTitle.Top += cArrowSz
-        lblSkip.Top += cArrowSz
       End If
+      lblSkip.Top = lblMsg.Top + lblMsg.Height
+      lblExtra.Top = lblSkip.Top
       CalcPos()
     End Set
   End Property
@@ -371,11 +372,11 @@ Public Class frmTooltip
     Else
       Me.Size = New Size(lblMsg.Width + 24, lblMsg.Height + lblTitle.Height + 36 + cArrowSz)
     End If
-    Me.lblSkip.Location = New Point(lblMsg.Left + 9 - Me.lblSkip.Width, lblMsg.Top + lblMsg.Height)
+    Me.lblSkip.Location = New Point(lblMsg.Width + 9 - Me.lblSkip.Width, lblMsg.Top + lblMsg.Height)
     If lblSkip.Visible Then
       lblExtra.Location = New Point(lblSkip.Left - lblExtra.Width - 20, lblMsg.Top + lblMsg.Height)
     Else
-      Me.lblExtra.Location = New Point(lblMsg.Left + 9 - Me.lblSkip.Width, lblMsg.Top + lblMsg.Height)
+      Me.lblExtra.Location = New Point(lblMsg.Width + 9 - Me.lblExtra.Width, lblMsg.Top + lblMsg.Height)
     End If
     ' Right and bottom anchors depend on Width and Height, so the position is recalculated after
     ' resizing.
