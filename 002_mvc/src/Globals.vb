@@ -21,6 +21,8 @@ Module Globals
     Friend Sub ShowInfoWindow(ByVal file As String, ByVal pos As Point)
         Dim frm As New frmInfo
         frm.File = file
+        frm.StartPosition = FormStartPosition.Manual
+        frm.Location = pos
         frm.Show()
     End Sub
 

@@ -204,15 +204,15 @@ Public Class Model
 				ElseIf evt = cm_notify.ev_writabilityChanged Then
 					v.WritabilityChanged()
 				End If
-
-				'See if that changes our global state
-				Dim hasChanges As Boolean = (cm_ModelIsUpdated_hidden() <> 0)
-				If (hasChanges <> hasPreviousChanges) Then
-					RaiseEvent HasChanges(hasChanges)
-					hasPreviousChanges = hasChanges
-				End If
 			End If
 		Next
+
+		'See if that changes our global state
+		Dim hasChanges As Boolean = (cm_ModelIsUpdated_hidden() <> 0)
+		If (hasChanges <> hasPreviousChanges) Then
+			RaiseEvent HasChanges(hasChanges)
+			hasPreviousChanges = hasChanges
+		End If
 	End Sub
 
 	Public Shared ReadOnly Property Views(ByVal param As UInt32) As ObjectModel.ReadOnlyCollection(Of View)
@@ -245,8 +245,9 @@ Public Class Model
 	Friend Shared Sub RemoveView(ByVal v As View)
 		m_views.Remove(v)
 		If v.HasControl Then
-			RemoveHandler v.Ctrl.Click, AddressOf PopupName
+			RemoveHandler v.Ctrl.MouseUp, AddressOf PopupName
 		End If
+		If v.HasLabel Then RemoveHandler v.Label.MouseUp, AddressOf PopupName
 	End Sub
 
 	Private Shared Sub PopupName(ByVal sender As Object, ByVal e As EventArgs)

@@ -106,11 +106,14 @@ Module nbm_import
     Friend Function cm_getParamValueAsInt_hidden(ByVal param As UInteger, ByVal index As Integer, ByRef value As UInteger) As nbm_types.cm_result
     End Function
     ''' <summary>
-    ''' Binds to the same native export as the UInteger overload above. VB picks the overload from
-    ''' the type of the variable passed as value, and the native side receives a pointer either way.
+    ''' Reads through the UInteger overload above, since the native export writes a 4-byte integer,
+    ''' and hands the value on as a Double. VB picks the overload from the type of the variable
+    ''' passed as value.
     ''' </summary>
-    <DllImportAttribute(DLLname, CharSet:=CharSet.Unicode, CallingConvention:=CallingConvention.Cdecl, EntryPoint:="cm_getParamValueAsInt", ExactSpelling:=True)> _
     Friend Function cm_getParamValueAsInt_hidden(ByVal param As UInteger, ByVal index As Integer, ByRef value As Double) As nbm_types.cm_result
+        Dim v As UInteger
+        cm_getParamValueAsInt_hidden = cm_getParamValueAsInt_hidden(param, index, v)
+        value = v
     End Function
     <DllImportAttribute(DLLname, CharSet:=CharSet.Unicode, CallingConvention:=CallingConvention.Cdecl, EntryPoint:="cm_getParamCurValueAsText", ExactSpelling:=True)> _
     Friend Function cm_getParamCurValueAsText_hidden(ByVal param As UInteger, _
@@ -383,11 +386,12 @@ Public Module nbm_types
     Public Enum cm_modifier As Int32
         m_none = 0
         ''' <summary>
-        ''' m_shift and Ctrl use the same bits as Keys.Shift and Keys.Control in Windows Forms.
+        ''' m_shift, Ctrl and Alt use the same bits as Keys.Shift, Keys.Control and Keys.Alt in
+        ''' Windows Forms.
         ''' </summary>
         m_shift = &H10000
         Ctrl = &H20000
-        Alt = 266144
+        Alt = &H40000
     End Enum
 
 

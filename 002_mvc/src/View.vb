@@ -180,7 +180,7 @@ Public Class View
             End If
             If m_data.Value = m_data.DefaultValue Then
                 ctrl.Font = Control.DefaultFont
-            Else
+            ElseIf Not ctrl.Font.Italic Then
                 ctrl.Font = New Font(Control.DefaultFont.Name, Control.DefaultFont.Size, FontStyle.Italic)
             End If
             Me.m_updating = False
@@ -210,7 +210,7 @@ Public Class View
             End If
             If v = m_data.DefaultValue Then
                 ctrl.Font = Control.DefaultFont
-            Else
+            ElseIf Not ctrl.Font.Italic Then
                 ctrl.Font = New Font(Control.DefaultFont.Name, Control.DefaultFont.Size, FontStyle.Italic)
             End If
             Me.m_updating = False
@@ -251,8 +251,8 @@ Public Class View
                 ' The list is searched by ItemData rather than by index, because FillComboBox
                 ' skips entries with empty names and a list index can therefore differ from
                 ' the value. If no item carries the value, the current selection is left as it
-                ' is.
-                If m_data.Value < ctrl.Items.Count Then
+                ' is; a value past the parameter's values clears it.
+                If m_data.Value < m_data.ValueCount Then
                     For i As Integer = 0 To ctrl.Items.Count - 1 Step 1
                         Dim item As ComboBoxItem = TryCast(ctrl.Items.Item(i), ComboBoxItem)
                         If item IsNot Nothing AndAlso item.ItemData = v Then
@@ -287,7 +287,7 @@ Public Class View
             End If
             If m_data.Value = m_data.DefaultValue Then
                 lbl.Font = Control.DefaultFont
-            Else
+            ElseIf Not lbl.Font.Italic Then
                 lbl.Font = New Font(Control.DefaultFont.Name, Control.DefaultFont.Size, FontStyle.Italic)
             End If
             Me.m_updating = False
@@ -326,7 +326,7 @@ Public Class View
                 Me.Ctrl.ForeColor = Control.DefaultForeColor
             End If
             If m_value <> m_data.DefaultValue Then
-                rbt.Font = New Font(Control.DefaultFont.Name, Control.DefaultFont.Size, FontStyle.Italic)
+                If Not rbt.Font.Italic Then rbt.Font = New Font(Control.DefaultFont.Name, Control.DefaultFont.Size, FontStyle.Italic)
             Else
                 rbt.Font = Control.DefaultFont
             End If
@@ -389,12 +389,13 @@ Public Class View
     End Sub
 
     ''' <summary>
-    ''' An unreadable parameter shows an empty control, and a combo box also loses its
-    ''' selection. Becoming readable again re-reads the value.
+    ''' An unreadable parameter shows an empty text view, and a combo box loses its selection;
+    ''' the other views keep their caption or value name. Becoming readable again re-reads the
+    ''' value.
     ''' </summary>
     Private Sub SetReadability(ByVal readable As Boolean)
         If Not readable Then
-            Me.m_ctrl.Text = ""
+            If Me.IsTextBasedControl() Then Me.m_ctrl.Text = ""
             If Me.m_type = ViewType.dropdownlist Then
                 Dim combo As ComboBox = TryCast(Me.m_ctrl, ComboBox)
                 If Not combo Is Nothing Then
@@ -626,13 +627,14 @@ Public Class View
                     brush = TryCast(IIf(Me.m_data.Changed, Brushes.Blue, SystemBrushes.ControlText), Brush)
                 End If
                 Dim font As Font
-                ' Italic marks entries whose list index is not equal to the default value.
-                If e.Index = Me.m_data.DefaultValue Then
+                ' Italic marks entries whose value is not the default value.
+                If TryCast(cmb.Items.Item(e.Index), ComboBoxItem).ItemData = Me.m_data.DefaultValue Then
                     font = Control.DefaultFont
                 Else
                     font = New Font(Control.DefaultFont.Name, Control.DefaultFont.Size, FontStyle.Regular Or FontStyle.Italic)
                 End If
                 e.Graphics.DrawString(cmb.Items.Item(e.Index).ToString(), font, brush, e.Bounds, StringFormat.GenericDefault)
+                If font IsNot Control.DefaultFont Then font.Dispose()
             End If
             e.DrawFocusRectangle()
         End If
