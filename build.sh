@@ -5,7 +5,7 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 gcc -shared -fPIC -O2 -Wall -fvisibility=hidden -o stubs/cm_nbmx100/libcm_nbmx100.so stubs/cm_nbmx100/cm_nbmx100.c
-for proj in 001_Midevik/src/Midevik.vbproj examples/ModelTour/ModelTour.vbproj tests/Midevik.Tests.vbproj; do
+for proj in Midevik/src/Midevik.vbproj examples/ModelTour/ModelTour.vbproj tests/Midevik.Tests.vbproj; do
     dotnet build -nologo -v q "$proj"
     cp stubs/cm_nbmx100/libcm_nbmx100.so "$(dirname "$proj")/bin/Debug/net48/"
 done
