@@ -69,15 +69,15 @@ Public Class ProgramTests
             Assert.That(ctrl.Parent.Parent.Text, Iz.EqualTo(Model.CategoryName(p.Category)), p.Name)
             Dim kind As Type
             Select Case p.DisplayHint
-                Case nbm_types.cm_displayHint.cdh_hexValue : kind = GetType(FlatTextbox)
-                Case nbm_types.cm_displayHint.cdh_led To nbm_types.cm_displayHint.cdh_CGVLG : kind = GetType(led)
-                Case nbm_types.cm_displayHint.cdh_text : kind = GetType(Label)
-                Case nbm_types.cm_displayHint.cdh_Checkbox : kind = GetType(ChkboxSizable)
-                Case nbm_types.cm_displayHint.cdh_ClickButton, nbm_types.cm_displayHint.cdh_BiState : kind = GetType(Button)
+                Case nbm_types.cm_displayHint.dh_number : kind = GetType(FlatTextbox)
+                Case nbm_types.cm_displayHint.LedOrangeGreen To nbm_types.cm_displayHint.LedRedYellow : kind = GetType(led)
+                Case nbm_types.cm_displayHint.dh_label : kind = GetType(Label)
+                Case nbm_types.cm_displayHint.dh_checkbox : kind = GetType(ChkboxSizable)
+                Case nbm_types.cm_displayHint.dh_buttonNO, nbm_types.cm_displayHint.dh_buttonNC : kind = GetType(Button)
                 Case Else : kind = GetType(ComboBox)
             End Select
             Assert.That(ctrl, Iz.InstanceOf(kind), p.Name)
-            If p.DisplayHint <> nbm_types.cm_displayHint.cdh_text Then
+            If p.DisplayHint <> nbm_types.cm_displayHint.dh_label Then
                 Assert.That(ctrl.Parent.Controls("lbl" & p.Name).Text, Iz.EqualTo(p.Caption), p.Name)
             End If
         Next

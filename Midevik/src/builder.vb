@@ -104,14 +104,14 @@ Module Builder
     End Sub
 
     ''' <summary>
-    ''' Creates the caption label and value control for one parameter. cdh_text parameters get no
+    ''' Creates the caption label and value control for one parameter. dh_label parameters get no
     ''' caption, so the View receives Nothing as its label.
     ''' </summary>
     Private Function GetOrCreateView(param As Parameter, grp As Panel) As View
         Dim result As View
         Dim lbl As Label = Nothing
 
-        If param.DisplayHint <> nbm_types.cm_displayHint.cdh_text Then
+        If param.DisplayHint <> nbm_types.cm_displayHint.dh_label Then
             lbl = New Label With {
                 .Text = param.Caption,
                 .Location = New Point(cMargin, cGroupTop + param.GroupPosition * cRowSize),
@@ -124,17 +124,17 @@ Module Builder
             lbl.Show()
         End If
 
-        If param.DisplayHint = nbm_types.cm_displayHint.cdh_hexValue Then
+        If param.DisplayHint = nbm_types.cm_displayHint.dh_number Then
             Dim ftb As New FlatTextbox With {
                 .Name = "ftb" & param.Name
             }
             SetlocationAndHeight(ftb, param.GroupPosition, grp)
-            result = New View(ftb, param.Index, lbl, View.TextType.Hex, True)
+            result = New View(ftb, param.Index, lbl, View.TextType.ttHexadecimal, True)
 
-        ElseIf param.DisplayHint >= nbm_types.cm_displayHint.cdh_led AndAlso
-            param.DisplayHint <= nbm_types.cm_displayHint.cdh_CGVLG Then
-            ' Every hint from cdh_led through cdh_CGVLG shows as an LED, which relies on those
-            ' enum values being contiguous.
+        ElseIf param.DisplayHint >= nbm_types.cm_displayHint.LedOrangeGreen AndAlso
+            param.DisplayHint <= nbm_types.cm_displayHint.LedRedYellow Then
+            ' Every hint from LedOrangeGreen through LedRedYellow shows as an LED, which relies on
+            ' those enum values being contiguous.
             Dim led As New led With {
                 .Name = "led" & param.Name
             }
@@ -146,14 +146,14 @@ Module Builder
             ' The LED's final size, 22 x 15, is applied after the View is created.
             led.Size = New Size(cControlHeight, 15)
 
-        ElseIf param.DisplayHint = nbm_types.cm_displayHint.cdh_text Then
+        ElseIf param.DisplayHint = nbm_types.cm_displayHint.dh_label Then
             Dim lblTxt As New Label With {
                 .Name = "txt" & param.Name
             }
             SetlocationAndHeight(lblTxt, param.GroupPosition, grp)
             result = New View(lblTxt, param.Index, lbl, False)
 
-        ElseIf param.DisplayHint = nbm_types.cm_displayHint.cdh_Checkbox Then
+        ElseIf param.DisplayHint = nbm_types.cm_displayHint.dh_checkbox Then
             Dim chk As New ChkboxSizable With {
                 .Name = "chk" & param.Name
             }
@@ -164,7 +164,7 @@ Module Builder
             End With
             result = New View(chk, param.Index, lbl, False)
 
-        ElseIf param.DisplayHint = nbm_types.cm_displayHint.cdh_ClickButton Then
+        ElseIf param.DisplayHint = nbm_types.cm_displayHint.dh_buttonNO Then
             ' Buttons are 23 high and sit one pixel above the row's other controls.
             Dim btn As New Button With {
                 .Location = New Point((cCaptionMargin + cCaptionWidth + cMargin), (cGroupTop + param.GroupPosition * cRowSize - 1)),
@@ -175,7 +175,7 @@ Module Builder
             result = New View(btn, param.Index, True, lbl, False)
             btn.Show()
 
-        ElseIf param.DisplayHint = nbm_types.cm_displayHint.cdh_BiState Then
+        ElseIf param.DisplayHint = nbm_types.cm_displayHint.dh_buttonNC Then
             Dim btn As New Button With {
                 .Location = New Point((cCaptionMargin + cCaptionWidth + cMargin), (cGroupTop + param.GroupPosition * cRowSize - 1)),
                 .Parent = grp,

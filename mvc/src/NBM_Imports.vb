@@ -373,14 +373,6 @@ Public Module nbm_types
         dh_buttonNC
         dh_label
         dh_trackbar
-        ' The names the program's builder uses for the same hints.
-        cdh_text = dh_label
-        cdh_hexValue = dh_number
-        cdh_led = LedOrangeGreen
-        cdh_CGVLG = LedRedYellow
-        cdh_Checkbox = dh_checkbox
-        cdh_ClickButton = dh_buttonNO
-        cdh_BiState = dh_buttonNC
     End Enum
 
     Public Enum cm_modifier As Int32

@@ -36,7 +36,6 @@ Public Class View
         ttValueText
         ttDecimal
         ttHexadecimal
-        Hex = ttHexadecimal
     End Enum
 
     ''' <summary>
