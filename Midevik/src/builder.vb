@@ -94,7 +94,7 @@ Module Builder
     End Function
 
 
-    Private Sub SetlocationAndHeight(ByRef ctl As Control, pos As Integer, ByRef parent As Control)
+    Private Sub SetLocationAndSize(ByRef ctl As Control, pos As Integer, ByRef parent As Control)
         If ctl Is Nothing Then Exit Sub
         ' Places the control in the value column of its row with a fixed 88 x 22 size.
         ctl.Location = New Point(cCaptionMargin + cCaptionWidth + cMargin, (cGroupTop + pos * cRowSize))
@@ -128,7 +128,7 @@ Module Builder
             Dim ftb As New FlatTextbox With {
                 .Name = "ftb" & param.Name
             }
-            SetlocationAndHeight(ftb, param.GroupPosition, grp)
+            SetLocationAndSize(ftb, param.GroupPosition, grp)
             result = New View(ftb, param.Index, lbl, View.TextType.ttHexadecimal, True)
 
         ElseIf param.DisplayHint >= nbm_types.cm_displayHint.LedOrangeGreen AndAlso
@@ -138,7 +138,7 @@ Module Builder
             Dim led As New led With {
                 .Name = "led" & param.Name
             }
-            SetlocationAndHeight(led, param.GroupPosition, grp)
+            SetLocationAndSize(led, param.GroupPosition, grp)
             led.Size = New Size(cControlHeight, 15)
             led.Size = New Size(cControlWidth, cControlHeight)
             led.BackColor = Color.FromArgb(&HFFD6D6D6)
@@ -150,14 +150,14 @@ Module Builder
             Dim lblTxt As New Label With {
                 .Name = "txt" & param.Name
             }
-            SetlocationAndHeight(lblTxt, param.GroupPosition, grp)
+            SetLocationAndSize(lblTxt, param.GroupPosition, grp)
             result = New View(lblTxt, param.Index, lbl, False)
 
         ElseIf param.DisplayHint = nbm_types.cm_displayHint.dh_checkbox Then
             Dim chk As New ChkboxSizable With {
                 .Name = "chk" & param.Name
             }
-            SetlocationAndHeight(chk, param.GroupPosition, grp)
+            SetLocationAndSize(chk, param.GroupPosition, grp)
             chk.Height = 25
             With chk
                 .Top -= 3
@@ -188,7 +188,7 @@ Module Builder
         Else
             ' Any other display hint falls back to a combo box.
             Dim cmb As New ComboBox
-            SetlocationAndHeight(cmb, param.GroupPosition, grp)
+            SetLocationAndSize(cmb, param.GroupPosition, grp)
             With cmb
                 .Name = "cmb" & param.Name
             End With

@@ -22,7 +22,7 @@ Public NotInheritable Class frmAbout
         Me.Close()
     End Sub
 
-    Private Sub lllIcons_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lllUsbIcons.LinkClicked
+    Private Sub lllUsbIcons_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lllUsbIcons.LinkClicked
         ' Shows the link in the visited color before the browser is launched.
         lllUsbIcons.LinkVisited = True
         OpenLink("https://www.flaticon.com/free-icons/usb")

@@ -18,7 +18,7 @@ Public Class frmMain
 
     Private m_demo As Demo = Nothing
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Declining closes the window before the model is started or the timer is created.
         If Not My.Settings.UELA_accepted Then
             If frmSla.ShowDialog(Me) <> DialogResult.OK Then
@@ -30,18 +30,18 @@ Public Class frmMain
         End If
 
         m_cmdLineArgs = My.Application.CommandLineArgs
-        Dim chiptype As UInt32
+        Dim logMask As UInt32
         ' Each switch adds one bit: /model 16, /com 8, /i2c 4, /spi 2, /phys 1, so "/com /phys"
         ' gives 9. A repeated switch adds its value again and can carry into the next bit.
         For Each s In m_cmdLineArgs
-            If (s = "/model") Then chiptype = chiptype + 16
-            If (s = "/com") Then chiptype = chiptype + 8
-            If (s = "/i2c") Then chiptype = chiptype + 4
-            If (s = "/spi") Then chiptype = chiptype + 2
-            If (s = "/phys") Then chiptype = chiptype + 1
+            If (s = "/model") Then logMask = logMask + 16
+            If (s = "/com") Then logMask = logMask + 8
+            If (s = "/i2c") Then logMask = logMask + 4
+            If (s = "/spi") Then logMask = logMask + 2
+            If (s = "/phys") Then logMask = logMask + 1
         Next
 
-        mvc.Model.Start(chiptype)
+        mvc.Model.Start(logMask)
         m_heightMargin = Me.Height - Me.ClientSize.Height
         mvc.Model.Tooltip = theTooltip
         mvc.Model.ChipType = CType(My.Settings.Model, mvc.nbm_types.cm_chipType)
@@ -66,8 +66,8 @@ Public Class frmMain
         ' Focuses the first control of the first parameter that has a shortcut, counting from
         ' index 1.
         For i As UInt32 = 1 To mvc.Model.ParameterCount - 1
-            Dim caret As String = mvc.Model.Parameter(i).Shortcut
-            If caret <> "" Then
+            Dim shortcut As String = mvc.Model.Parameter(i).Shortcut
+            If shortcut <> "" Then
                 Dim vs As ObjectModel.ReadOnlyCollection(Of mvc.View) = mvc.Model.Views(i)
                 If vs.Count > 0 Then
                     If vs(0).HasControl Then

@@ -322,12 +322,12 @@ Public Class frmTooltip
     If m_dir = ArrowDirection.TopLeft Or m_dir = ArrowDirection.TopRight Then r.Y += cArrowSz
     RoundedCornerRectangle(r)
 
-    Dim rect3 As RectangleF = Me.m_pathRegion.GetBounds()
+    Dim pathBounds As RectangleF = Me.m_pathRegion.GetBounds()
     ' The path is shrunk by BorderSize and then shifted by half the pen width, so the stroke is
     ' not clipped. For example, a width of 300 and a border of 6 give a scale of 0.98, so the path
     ' spans 3–297 and the stroke spans 0–300.
-    Dim scaleX As Single = 1.0F - Me.BorderSize / rect3.Width
-    Dim scaleY As Single = 1.0F - Me.BorderSize / rect3.Height
+    Dim scaleX As Single = 1.0F - Me.BorderSize / pathBounds.Width
+    Dim scaleY As Single = 1.0F - Me.BorderSize / pathBounds.Height
 
 
     Using pen As New Pen(Me.ForeColor, BorderSize)

@@ -43,7 +43,7 @@ Public Class Model
 		Return CreateGenericInfoHotspot(parent, df.Name)
 	End Function
 
-	Private Shared Function CreatInfoHotspot(ByVal v As View) As Label
+	Private Shared Function CreateInfoHotspot(ByVal v As View) As Label
 		Dim lbl As Label = CreateInfoHotspot(v.Ctrl.Parent, v.Parameter)
 		If Not lbl Is Nothing Then
 			Dim newLoc As Drawing.Point = v.Ctrl.Location
@@ -194,7 +194,7 @@ Public Class Model
 				If evt = cm_notify.ev_dataChanged Then
 					v.DataChanged()
 				ElseIf evt = cm_notify.ev_defaultChanged Then
-					v.Defaultchanged()
+					v.DefaultChanged()
 				ElseIf evt = cm_notify.ev_updateFlagChanged Then
 					v.UpdatedChanged()
 				ElseIf evt = cm_notify.ev_definitionChanged Then
@@ -278,7 +278,7 @@ Public Class Model
 		If v.HasControl Then
 			' A view goes when its control is disposed, such as with the window that holds it.
 			AddHandler v.Ctrl.Disposed, Sub(sender As Object, e As EventArgs) RemoveView(v)
-			CreatInfoHotspot(v)
+			CreateInfoHotspot(v)
 			AddHandler v.Ctrl.MouseUp, AddressOf PopupName
 			' Sets the control's initial access state from the model before the user can touch it.
 			v.WritabilityChanged()

@@ -275,7 +275,7 @@ Module nbm_import
     ''' The Boolean argument is passed as a 4-byte BOOL, so True arrives as 1 and False as 0.
     ''' </summary>
     <DllImportAttribute(DLLname, CharSet:=CharSet.Unicode, CallingConvention:=CallingConvention.Cdecl, EntryPoint:="cm_notificationsEnabled", ExactSpelling:=True)> _
-    Friend Sub cm_notificationsEnabled_hidden(ByVal enabaled As Boolean)
+    Friend Sub cm_notificationsEnabled_hidden(ByVal enabled As Boolean)
     End Sub
 
     <DllImportAttribute(DLLname, CharSet:=CharSet.Unicode, CallingConvention:=CallingConvention.Cdecl, EntryPoint:="cm_getReadable", ExactSpelling:=True)> _

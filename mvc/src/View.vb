@@ -122,7 +122,7 @@ Public Class View
         End Get
     End Property
 
-    Public ReadOnly Property ReadAble() As Boolean
+    Public ReadOnly Property Readable() As Boolean
         Get
             Return Me.m_data.Readable
         End Get
@@ -466,7 +466,7 @@ Public Class View
         RaiseEvent DataHasChanged(Me)
     End Sub
 
-    Friend Sub Defaultchanged()
+    Friend Sub DefaultChanged()
         Me.UpdateControl()
     End Sub
 

@@ -212,12 +212,12 @@ Public Class led
             If Active Then
                 Dim path As New GraphicsPath
                 path.AddRectangle(Me.ClientRectangle)
-                Dim tgb1 As New PathGradientBrush(path)
-                tgb1.CenterColor = m_cz_light
-                tgb1.SurroundColors = New Color() {Me.m_colorZero}
-                e.Graphics.FillRectangle(tgb1, Me.ClientRectangle)
+                Dim gradient As New PathGradientBrush(path)
+                gradient.CenterColor = m_cz_light
+                gradient.SurroundColors = New Color() {Me.m_colorZero}
+                e.Graphics.FillRectangle(gradient, Me.ClientRectangle)
                 path.Dispose()
-                tgb1.Dispose()
+                gradient.Dispose()
             Else
                 Dim sb As New SolidBrush(Me.BackColor)
                 e.Graphics.FillRectangle(sb, Me.ClientRectangle)
@@ -228,21 +228,21 @@ Public Class led
             If Active Then
                 Dim path As New GraphicsPath
                 path.AddRectangle(Me.ClientRectangle)
-                Dim tgb1 As New PathGradientBrush(path)
-                tgb1.CenterColor = m_cz_light
-                tgb1.SurroundColors = New Color() {Me.m_colorZero}
-                e.Graphics.FillRectangle(tgb1, Me.ClientRectangle)
+                Dim gradient As New PathGradientBrush(path)
+                gradient.CenterColor = m_cz_light
+                gradient.SurroundColors = New Color() {Me.m_colorZero}
+                e.Graphics.FillRectangle(gradient, Me.ClientRectangle)
                 path.Dispose()
-                tgb1.Dispose()
+                gradient.Dispose()
             Else
                 Dim path As New GraphicsPath
                 path.AddRectangle(Me.ClientRectangle)
-                Dim tgb1 As New PathGradientBrush(path)
-                tgb1.CenterColor = m_co_light
-                tgb1.SurroundColors = New Color() {Me.m_colorOne}
-                e.Graphics.FillRectangle(tgb1, Me.ClientRectangle)
+                Dim gradient As New PathGradientBrush(path)
+                gradient.CenterColor = m_co_light
+                gradient.SurroundColors = New Color() {Me.m_colorOne}
+                e.Graphics.FillRectangle(gradient, Me.ClientRectangle)
                 path.Dispose()
-                tgb1.Dispose()
+                gradient.Dispose()
             End If
 
         End If
