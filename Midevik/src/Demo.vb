@@ -264,8 +264,8 @@ Public Class Demo
                         m_vdhcfg.Value = 1
                         Model.Parameter("ewEna").Value = 1
 
-                        ' Chip type 2 and above get a different set of values for the same demo.
-                        If Model.ChipType >= 2 Then
+                        ' The 5100 family gets a different set of values for the same demo.
+                        If Model.ChipType >= nbm_types.cm_chipType.Nbm5100A Then
                             m_vfix.Value = 3
                             m_ewLvl.Value = 0
                             m_vset.Value = 6

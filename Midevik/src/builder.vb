@@ -29,7 +29,6 @@ Module Builder
     ''' panel. Colour and height are applied only when the panel is created.
     ''' </summary>
     Private Function GetOrCreateBlock(cat As nbm_types.cm_category, group As nbm_types.cm_group, parent As Control, col As Color) As GroupPanel
-        Dim result As GroupPanel = Nothing
         Dim title As String = Model.GroupName(group)
         If parent.Controls IsNot Nothing Then
             For Each ctrl As GroupPanel In parent.Controls.OfType(Of GroupPanel)()
@@ -55,8 +54,7 @@ Module Builder
             .Height = cGroupTop + Model.GroupParamCount(cat, group) * cRowSize + cControlVerticalMargin
             .Show()
         End With
-        result = newBlock
-        Return result
+        Return newBlock
     End Function
 
     ''' <summary>
@@ -64,12 +62,11 @@ Module Builder
     ''' the final Top.
     ''' </summary>
     Private Function GetOrCreateCategory(cat As nbm_types.cm_category, parent As Control, top As Integer, col As Color) As Panel
-        Dim result As Panel = Nothing
         Dim title As String = Model.CategoryName(cat)
         If parent.Controls IsNot Nothing Then
-            For Each ctrl As Control In parent.Controls.OfType(Of Panel)()
+            For Each ctrl As Panel In parent.Controls.OfType(Of Panel)()
                 If ctrl.Text = title Then
-                    Return DirectCast(ctrl, Panel)
+                    Return ctrl
                 End If
             Next ctrl
         End If
@@ -89,8 +86,7 @@ Module Builder
             .Name = "cat" & Replace(Replace(title, " ", "_"), "/", "_")
             .Show()
         End With
-        result = newBlock
-        Return result
+        Return newBlock
     End Function
 
 
@@ -270,9 +266,9 @@ Module Builder
             GetOrCreateView(param, grp)
         Next n
 
-        ' Only categories 0 and 1 are arranged and stacked. Both must have groups, or
-        ' ArrangeBlocks throws.
-        For cat As nbm_types.cm_category = 0 To CType(1, nbm_types.cm_category)
+        ' Only the state and control categories are arranged and stacked. Both must have groups,
+        ' or ArrangeBlocks throws.
+        For cat As nbm_types.cm_category = nbm_types.cm_category.cat_state To nbm_types.cm_category.cat_control
             Dim catBox As Panel = GetOrCreateCategory(cat, parent, postop, catCol)
             ArrangeBlocks(catBox, postop)
             postop += catBox.Height + cMargin

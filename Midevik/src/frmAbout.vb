@@ -1,6 +1,3 @@
-Imports System.ComponentModel
-Imports System.Windows.Forms.VisualStyles.VisualStyleElement
-
 Public NotInheritable Class frmAbout
 
     Private Sub frmAbout_Load(sender As Object, e As EventArgs) Handles MyBase.Load

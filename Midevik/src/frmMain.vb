@@ -266,7 +266,7 @@ Public Class frmMain
         If result <> mvc.nbm_types.cm_result.cmOK Then
             ' linenr means something different for each result: an error number for read and open
             ' errors, a line number for cmFailed, and an address for cmBadAddress.
-            Dim msg As String = "Reading " + filepath + " failed." + Chr(13) + Chr(10)
+            Dim msg As String = "Reading " + filepath + " failed." + vbCrLf
             Select Case result
                 Case mvc.nbm_types.cm_result.cmIllegalName
                     msg = msg + "The file name is malformed or missing."
@@ -322,7 +322,7 @@ Public Class frmMain
     ''' KeyPreview is set, so these keys reach the form before the focused control does.
     ''' </summary>
     Private Sub frmMain_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        Dim flags As UInt32 = Control.ModifierKeys
+        Dim flags As Keys = Control.ModifierKeys
         Select Case e.KeyCode
             Case Keys.F5
                 tsbRead.PerformClick()
@@ -488,8 +488,6 @@ Public Class frmMain
         ' GuiShows7100 equal to ModelIs5100 means 7100 views for a 5100 model, or the reverse. A
         ' change within one family keeps the current views.
         If Not (GuiShows7100 Xor ModelIs5100) Then
-            Dim pl As PictureBox = pcbLogo
-            Dim lb As Label = lblTitle
             ' The old panels are disposed, which removes their views from the model. Clear also
             ' removes the logo and the title, which BuildModelViews relies on, so they are added
             ' back first.
@@ -497,8 +495,8 @@ Public Class frmMain
                 old.Dispose()
             Next
             pnl.Controls.Clear()
-            pnl.Controls.Add(pl)
-            pnl.Controls.Add(lb)
+            pnl.Controls.Add(pcbLogo)
+            pnl.Controls.Add(lblTitle)
             BuildModelViews()
         End If
     End Sub

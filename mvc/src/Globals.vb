@@ -1,4 +1,3 @@
-Imports nbm_types
 Module Globals
 
     Private m_callback As cm_notify_function_t = Nothing

@@ -17,12 +17,7 @@ Public Class Model
 		Dim file As String = Application.StartupPath & "\info\" & name & ".html"
 
 		Dim lbl As Label = Nothing
-		Dim fileExists As Boolean = True
-		If My.Computer.FileSystem.FileExists(file) = False Then
-			fileExists = False
-		End If
-
-		If fileExists = True Then
+		If My.Computer.FileSystem.FileExists(file) Then
 			'Create the info hotspot
 			lbl = New Label
 			lbl.Size = New Size(20, 20)
@@ -49,7 +44,6 @@ Public Class Model
 			Dim newLoc As Drawing.Point = v.Ctrl.Location
 			' The icon goes 6 px to the right of the control, level with its top.
 			newLoc.X = newLoc.X + (v.Ctrl.Width + 6)
-			newLoc.Y = newLoc.Y + 0
 			lbl.Location = newLoc
 			v.m_infoIcon = lbl
 

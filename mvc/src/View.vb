@@ -341,9 +341,6 @@ Public Class View
         Dim v As UInteger = 0
         If Me.m_data.Readable Then
             v = Me.m_data.Value
-            If Me.IsTextBasedControl() Then
-                Dim txt As String = m_data.Text
-            End If
             Me.m_updating = True
             Select Case Me.m_type
                 Case ViewType.flattextbox
@@ -380,7 +377,6 @@ Public Class View
                     If Not rbt Is Nothing Then Me.SetRadioButton(rbt)
 
                 Case ViewType.button
-                    Dim btn As Button = TryCast(Me.m_ctrl, Button)
                     ' A button shows no value, so it is ready for the next click at once.
                     Me.m_updating = False
             End Select
@@ -441,9 +437,6 @@ Public Class View
         Dim writable As Boolean = Me.m_data.Writable
         If Me.m_type <> ViewType.none Then
             Me.SetWritability(writable)
-        End If
-        If Me.m_type = ViewType.led Then
-            Me.m_type = ViewType.led
         End If
         RaiseEvent WritabilityHasChanged(Me, writable)
     End Sub
@@ -589,8 +582,7 @@ Public Class View
                 Me.SetTextboxText(txt, True)
             ElseIf e.KeyCode = Keys.F1 Then
                 ' F1 opens the help as if the info icon had been clicked.
-                Dim args As EventArgs = New EventArgs
-                Globals.lblInfo_Click(Me.m_infoIcon, args)
+                Globals.lblInfo_Click(Me.m_infoIcon, EventArgs.Empty)
             End If
         End If
     End Sub
@@ -599,8 +591,7 @@ Public Class View
         Dim cmb As ComboBox = TryCast(m_ctrl, ComboBox)
         If Not cmb Is Nothing Then
             If e.KeyCode = Keys.F1 Then
-                Dim args As EventArgs = New EventArgs
-                Globals.lblInfo_Click(Me.m_infoIcon, args)
+                Globals.lblInfo_Click(Me.m_infoIcon, EventArgs.Empty)
             End If
         End If
     End Sub
@@ -623,7 +614,7 @@ Public Class View
                     brush = SystemBrushes.GrayText
                     e.Graphics.FillRectangle(SystemBrushes.Control, e.Bounds)
                 Else
-                    brush = TryCast(IIf(Me.m_data.Changed, Brushes.Blue, SystemBrushes.ControlText), Brush)
+                    brush = If(Me.m_data.Changed, Brushes.Blue, SystemBrushes.ControlText)
                 End If
                 Dim font As Font
                 ' Italic marks entries whose value is not the default value.
@@ -718,8 +709,7 @@ Public Class View
     End Sub
 
     Public Sub LedInfo_Click(ByVal sender As led, ByVal active As Boolean)
-        Dim args As EventArgs = New EventArgs
-        Globals.lblInfo_Click(Me.m_infoIcon, args)
+        Globals.lblInfo_Click(Me.m_infoIcon, EventArgs.Empty)
     End Sub
 
     Public ReadOnly Property HasControl() As Boolean

@@ -3,7 +3,7 @@ Public Class frmInfo
     Private Sub frmInfo_KeyPress(sender As Object, e As KeyPressEventArgs) Handles Me.KeyPress
         ' Escape here only hides the window; while the browser has focus, its own handler closes
         ' it instead.
-        If e.KeyChar = ChrW(27) Then
+        If e.KeyChar = ChrW(Keys.Escape) Then
             Me.Hide()
         End If
     End Sub
