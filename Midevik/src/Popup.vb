@@ -43,10 +43,8 @@ Public Class Popup
     Dim h As Integer = 0
     Dim dividers As New List(Of divider)
     For Each altitude In ypts
-      Dim d As New divider(0, h, w, altitude - h)
-      dividers.Add(d)
-      d = New divider(w, h, w, altitude - h)
-      dividers.Add(d)
+      dividers.Add(New divider(0, h, w, altitude - h))
+      dividers.Add(New divider(w, h, w, altitude - h))
       h = altitude
     Next
 
