@@ -173,9 +173,7 @@ Public Class frmMain
                     tsbAuto.Enabled = True
                     tsbOpen.Enabled = True
                     tsbSave.Enabled = True
-                    tsbWrite.Enabled = True
-                    tsbRead.Enabled = True
-                    tsbDemo.Enabled = True
+                    ' Read, Write and Demo follow the mode and the interface.
                     AdjustIOBtnState()
                     ' The Demo's fast ticks stop; manual mode goes back to the slow interval.
                     If Not tsbAuto.Checked Then m_tmr.Interval = cSlow

@@ -338,9 +338,7 @@ Public Class View
     ''' SetReadability left in it. The force flag only affects text boxes.
     ''' </summary>
     Private Sub UpdateControl(Optional ByVal force As Boolean = False)
-        Dim v As UInteger = 0
         If Me.m_data.Readable Then
-            v = Me.m_data.Value
             Me.m_updating = True
             Select Case Me.m_type
                 Case ViewType.flattextbox
